@@ -17,8 +17,7 @@ Public Class UCCorridroGapFiller
                 If C3DFunctions.GetBaseObjects() Then
                     ' Palette events run outside a command, so the document is locked before
                     ' anything is written.
-                    Dim doclock As DocumentLock = C3DFunctions.AcadDoc.LockDocument
-                    Using tr As Transaction = C3DFunctions.m_tm.StartTransaction
+                    Using doclock As DocumentLock = C3DFunctions.AcadDoc.LockDocument, tr As Transaction = C3DFunctions.m_tm.StartTransaction
                         'InsertRegionAtSpecifiedStation
 
                         If (CBO_Corridor.SelectedItem = "All Corridors") Then
@@ -69,17 +68,17 @@ Public Class UCCorridroGapFiller
                                 Next
                                 tr.Commit()
                             Catch ex As Exception
+                                MsgBox("An error occurred while adding the extra assemblies: " & ex.Message, MsgBoxStyle.Exclamation, "Corridor Gap filler - Insertion failed")
+                                Exit Sub
                             End Try
                         End If
                     End Using
-                    doclock.Dispose()
                 End If
 
                 ' The rebuild runs in its own transaction after the stations have been committed.
                 ' The message appears only if this commit succeeds.
                 Try
-                    Dim doclock As DocumentLock = C3DFunctions.AcadDoc.LockDocument
-                    Using tr As Transaction = C3DFunctions.m_tm.StartTransaction
+                    Using doclock As DocumentLock = C3DFunctions.AcadDoc.LockDocument, tr As Transaction = C3DFunctions.m_tm.StartTransaction
                         'rebuild corridor
                         For Each id As ObjectId In C3DFunctions.CivilDoc.CorridorCollection
                             corr = C3DFunctions.m_tm.GetObject(id, OpenMode.ForRead)
@@ -97,9 +96,9 @@ Public Class UCCorridroGapFiller
                         Next
                         tr.Commit()
                     End Using
-                    doclock.Dispose()
                     MsgBox("The extra assemblies are added to the selected corridor(s)", MsgBoxStyle.Information, "Corridor Gap filler - Insertion complete")
                 Catch ex As Exception
+                    MsgBox("An error occurred while rebuilding the corridor(s): " & ex.Message, MsgBoxStyle.Exclamation, "Corridor Gap filler - Rebuild failed")
                 End Try
             End If
         Catch ex As Exception

@@ -71,7 +71,8 @@ Public Class PaletteTests
                      AddAssemblies(palette, "All Corridors", "5"))
 
         palette = OpenPalette("Main Road" & vbLf & "0-100 100-100.005")
-        Assert.Equal({Complete, "Main Road", "  0-100:", "  100-100.005:"}, AddAssemblies(palette, "Main Road", "0.01"))
+        Assert.Equal({"Corridor Gap filler - Insertion failed"}, AddAssemblies(palette, "Main Road", "0.01"))
+        Assert.Equal({Complete, "Main Road", "  0-100: 0.01 (Corridor Gap Filler)", "  100-100.005:"}, AddAssemblies(palette, "All Corridors", "0.01"))
     End Sub
 
     <Theory>
