@@ -111,7 +111,7 @@ Public Class UCCorridroGapFiller
     ''' </summary>
     Function ControleerNumerischVeld(ByVal tekstveld As Windows.Forms.TextBox) As Boolean
         If Not IsNumeric(tekstveld.Text) Then
-            Dim antw = MsgBox("This field requires a numeric value", vbInformation, "Invalid input!!")
+            MsgBox("This field requires a numeric value", vbInformation, "Invalid input!!")
             tekstveld.Focus()
             tekstveld.SelectionStart = 0
             tekstveld.SelectionLength = Len(tekstveld.Text)

@@ -31,7 +31,6 @@ Public Class CorridorGapFiller
     End Sub
     <CommandMethod("CorridorGapFiller")> _
     Public Sub XtraAssemblies()
-        Dim sizeDefault As System.Drawing.Size
         Try
             ' The palette set is built only on the first run of the command. Later runs just show
             ' it again, keeping the same control and its corridor list.
@@ -42,8 +41,7 @@ Public Class CorridorGapFiller
                 myPaletteset = New Autodesk.AutoCAD.Windows.PaletteSet("Corridor GAP Filler", id)
                 Palette_XtraAssemblies = New UCCorridroGapFiller
                 myPaletteset.TitleBarLocation = Autodesk.AutoCAD.Windows.PaletteSetTitleBarLocation.Right
-                sizeDefault = New System.Drawing.Size(345, 380)
-                myPaletteset.MinimumSize = sizeDefault
+                myPaletteset.MinimumSize = New System.Drawing.Size(345, 380)
                 myPaletteset.DockEnabled = Autodesk.AutoCAD.Windows.DockSides.None
                 myPaletteset.Add("Corridor Gap Filler", Palette_XtraAssemblies)
             End If
